@@ -1,0 +1,4 @@
+Namespace Cylaza.Sysatro.CAS.Core
+    Public Class SalutationBLL
+    End Class
+End Namespace

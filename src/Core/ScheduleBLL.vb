@@ -1,0 +1,4 @@
+Namespace Cylaza.Sysatro.CAS.Core
+    Public Class ScheduleBLL
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace Cylaza.Sysatro.CAS.Domain
+    Public Class AppBlockDto
+    End Class
+End Namespace
