@@ -269,7 +269,7 @@ Partial Public Class BlockRadioAppointment
             oGenFun.ConvertToTime(cmbSlotTimeTo.SelectedItem.ToString(), ApntTimeTo, "HH:mm")
 
 
-            objAppointment.EQBLK_Remarks = txtRemarks.Value.Trim.Replace("'", "''")
+            objAppointment.EQBLK_Remarks = txtRemarks.Value.Trim
             objAppointment.EQBLK_Date = ApntDate
             objAppointment.EQBLK_FrmTime = ApntTimeFrom
             objAppointment.EQBLK_ToTime = ApntTimeTo
