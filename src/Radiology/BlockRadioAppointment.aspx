@@ -47,7 +47,7 @@
                         <input id="txtAE" runat="server" type="hidden" />
                          <input id="txtAPBLK_NO" runat="server" type="hidden" />
 
-                        <button runat="server" id="btnSaveAppointment" class="NewButton" style="float: none">
+                        <button runat="server" type="button" id="btnSaveAppointment" class="NewButton" style="float: none">
                             Block Slot</button>
 
                     </div>
