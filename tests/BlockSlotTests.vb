@@ -70,7 +70,8 @@ Public Class BlockSlotTests
 
         Assert.Equal("Service visit", Site.Text(sHtml, "txtRemarks"))
         Assert.Matches("<select [^>]*disabled=""disabled""", sHtml)
-        Assert.Equal("10:00", Site.EndAt(sHtml).First())
+        Assert.Equal({"10:00"}, Site.EndAt(sHtml))
+        Assert.Equal("30 Minutes", Site.Text(sHtml, "lblAppDuration"))
         Assert.Equal("Unblock Slot", Site.Text(sHtml, "btnSaveAppointment"))
     End Sub
 

@@ -55,11 +55,12 @@ Partial Public Class BlockRadioAppointment
                 txtAPBLK_NO.Value = Request.Item("AppSerial")
                 btnSaveAppointment.InnerText = "Unblock Slot"
 
+                FillFreeSlots(Request.Item("Date"), Request.Item("Equipment"), sStartTimeFrm, Request.Item("AE"), CLng(Request.Item("AppSerial")))
                 Dim ToTime As DateTime
                 objGenFun.ConvertToDate(CStr(dtAppBlockDetails.Rows(0).Item("EQ_BLOCKTOTIME")), ToTime, "dd/MM/yyyy hh:mm:ss tt")
+                cmbSlotTimeTo.Items.Clear()
                 cmbSlotTimeTo.Items.Add(ToTime.ToString("HH:mm"))
                 cmbSlotTimeTo.Enabled = False
-                FillFreeSlots(Request.Item("Date"), Request.Item("Equipment"), sStartTimeFrm, Request.Item("AE"), CLng(Request.Item("AppSerial")))
             End If
 
             If cmbSlotTimeTo.SelectedIndex >= 0 Then
@@ -289,6 +290,7 @@ Partial Public Class BlockRadioAppointment
             If btnSaveAppointment.InnerText.ToUpper = "BLOCK SLOT" Then
                 sMsg = objCssd.CreateBlockAppnmnt(objAppointment)
                 If TypeOf sMsg Is String Then
+                    btnSaveAppointment.Disabled = False
                     ShowMessage(sMsg.ToString)
                 Else
                     btnSaveAppointment.Disabled = False
@@ -303,6 +305,7 @@ Partial Public Class BlockRadioAppointment
             End If
         Catch ex As Exception
             oGenFun.AddToLogFile("Method : " & Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            btnSaveAppointment.Disabled = False
             ShowMessage(ex.Message)
         End Try
     End Sub
