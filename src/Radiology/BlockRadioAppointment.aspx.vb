@@ -117,11 +117,11 @@ Partial Public Class BlockRadioAppointment
             dtAppSlotBlocking = objCssdBll.GetAppSlotBlockingForMachine(sEquipment, sAppDate, sAppDate)
 
             For Each dr In dtSchedule.Rows
-                Dim sFunctions As String
+                Dim sFilter As String
                 Dim ScheduleTime As Date
                 ScheduleTime = CDate(dr("FromTime"))
                 While ScheduleTime <= dr("ToTime")
-                    sFunctions = ""
+                    sFilter = ""
                     If dr("ISBREAK") = "Y" Then
 
                         If ScheduleTime >= dr("BreakStartTime") And ScheduleTime < dr("BreakEndTime") Then
@@ -132,10 +132,10 @@ Partial Public Class BlockRadioAppointment
                         Else
                             'for stype slot blocking
 
-                            sFunctions = Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
-                            sFunctions = sFunctions & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
-                            sFunctions = sFunctions & " and [BLOCK_CANCEL]='N' "
-                            Dim appBlkSlotrows() As DataRow = dtAppSlotBlocking.Select(sFunctions)
+                            sFilter = Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
+                            sFilter = sFilter & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
+                            sFilter = sFilter & " and [BLOCK_CANCEL]='N' "
+                            Dim appBlkSlotrows() As DataRow = dtAppSlotBlocking.Select(sFilter)
                             If appBlkSlotrows.Count > 0 Then
                                 If bEndTimeReached Then
                                     bIsCurrTimeLtAppTime = True
@@ -143,11 +143,11 @@ Partial Public Class BlockRadioAppointment
                                 End If
                             Else
 
-                                sFunctions = "[EQ_CODE]='" & sEquipment & "' and "
-                                sFunctions = sFunctions & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
-                                sFunctions = sFunctions & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
-                                sFunctions = sFunctions & " and [BOOK_CANCEL]='N' "
-                                Dim appointmrows() As DataRow = dtMachApp.Select(sFunctions)
+                                sFilter = "[EQ_CODE]='" & sEquipment & "' and "
+                                sFilter = sFilter & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
+                                sFilter = sFilter & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
+                                sFilter = sFilter & " and [BOOK_CANCEL]='N' "
+                                Dim appointmrows() As DataRow = dtMachApp.Select(sFilter)
                                 If appointmrows.Count > 0 Then
                                     If bEndTimeReached Then
                                         bIsCurrTimeLtAppTime = True
@@ -168,10 +168,10 @@ Partial Public Class BlockRadioAppointment
                     Else
                         'for stype slot blocking
 
-                        sFunctions = Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
-                        sFunctions = sFunctions & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
-                        sFunctions = sFunctions & " and [BLOCK_CANCEL]='N' "
-                        Dim appBlkSlotrows() As DataRow = dtAppSlotBlocking.Select(sFunctions)
+                        sFilter = Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
+                        sFilter = sFilter & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
+                        sFilter = sFilter & " and [BLOCK_CANCEL]='N' "
+                        Dim appBlkSlotrows() As DataRow = dtAppSlotBlocking.Select(sFilter)
                         If appBlkSlotrows.Count > 0 Then
                             If bEndTimeReached Then
                                 bIsCurrTimeLtAppTime = True
@@ -179,11 +179,11 @@ Partial Public Class BlockRadioAppointment
                             End If
                         Else
 
-                            sFunctions = "[EQ_CODE]='" & sEquipment & "' and "
-                            sFunctions = sFunctions & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
-                            sFunctions = sFunctions & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
-                            sFunctions = sFunctions & " and [BOOK_CANCEL]='N' "
-                            Dim appointmrows() As DataRow = dtMachApp.Select(sFunctions)
+                            sFilter = "[EQ_CODE]='" & sEquipment & "' and "
+                            sFilter = sFilter & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " >= [ApBk_AppNFrom] and "
+                            sFilter = sFilter & Val(ScheduleTime.ToString("HHmm", Globalization.CultureInfo.InvariantCulture)) & " < [ApBk_AppNTo] "
+                            sFilter = sFilter & " and [BOOK_CANCEL]='N' "
+                            Dim appointmrows() As DataRow = dtMachApp.Select(sFilter)
                             If appointmrows.Count > 0 Then
                                 If bEndTimeReached Then
                                     bIsCurrTimeLtAppTime = True
