@@ -29,7 +29,7 @@ Partial Public Class BlockRadioAppointment
             cmbSlotTimeTo.Items.Clear()
             Dim eqptime() As String = Request.Item("Time").Trim.Split("-"c)
             Dim sStartTimeFrm As String = eqptime(0)
-            Dim sStartTime As String = eqptime(1)
+            Dim sEndTime As String = eqptime(1)
             dtAppBlockDetails = CssdBLL.RetrieveEquipDt(Request.Item("Equipment").Trim)
             lblAppDate.InnerText = Request.Item("Date")
             lblAppStartTime.InnerText = sStartTimeFrm
@@ -94,7 +94,7 @@ Partial Public Class BlockRadioAppointment
         Dim dtTimeSlot As DataTable = New DataTable()
         Dim bIsCurrTimeLtAppTime As Boolean
         Dim bEndTimeReached As Boolean
-        Dim sAppDate As Date
+        Dim AppDate As Date
         Dim sCriteria As String
         Dim dr As DataRow
         Try
@@ -102,9 +102,9 @@ Partial Public Class BlockRadioAppointment
 
             sStartTime = sStartTime.Substring(0, 5)
             If sDate = "" Then
-                sAppDate = Date.Today
-            ElseIf objGenFun.ConvertToDate(sDate, sAppDate, "dd/MM/yyyy") = False Then
-                sAppDate = Date.Today
+                AppDate = Date.Today
+            ElseIf objGenFun.ConvertToDate(sDate, AppDate, "dd/MM/yyyy") = False Then
+                AppDate = Date.Today
             End If
 
             Dim FreeSlotDuration As Integer
@@ -112,9 +112,9 @@ Partial Public Class BlockRadioAppointment
             cmbSlotTimeTo.Items.Clear()
 
 
-            dtSchedule = objCssdBll.GetScheduleForMachine(sEquipment, sAppDate, sAppDate, CStr(Session("HoCode")))
-            dtMachApp = objCssdBll.GetAppointmentForMachine(sEquipment, sAppDate, sAppDate, "")
-            dtAppSlotBlocking = objCssdBll.GetAppSlotBlockingForMachine(sEquipment, sAppDate, sAppDate)
+            dtSchedule = objCssdBll.GetScheduleForMachine(sEquipment, AppDate, AppDate, CStr(Session("HoCode")))
+            dtMachApp = objCssdBll.GetAppointmentForMachine(sEquipment, AppDate, AppDate, "")
+            dtAppSlotBlocking = objCssdBll.GetAppSlotBlockingForMachine(sEquipment, AppDate, AppDate)
 
             For Each dr In dtSchedule.Rows
                 Dim sFilter As String
