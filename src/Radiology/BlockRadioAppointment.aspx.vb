@@ -71,7 +71,7 @@ Partial Public Class BlockRadioAppointment
                 objGenFun.ConvertToTime(sStartTimeFrm, FromTime, "HH:mm")
                 objGenFun.ConvertToTime(cmbSlotTimeTo.SelectedItem.ToString, Totime, "HH:mm")
 
-                lblAppDuration.InnerHtml = CStr(DateDiff(DateInterval.Minute, FromTime, Totime)) & " Minutes"
+                lblAppDuration.InnerHtml = DateDiff(DateInterval.Minute, FromTime, Totime) & " Minutes"
             End If
 
             txtRemarks.Focus()
@@ -238,7 +238,7 @@ Partial Public Class BlockRadioAppointment
                 Dim Totime As DateTime
                 objGen.ConvertToTime(sStartTime, FromTime, "HH:mm")
                 objGen.ConvertToTime(cmbSlotTimeTo.SelectedItem.ToString, Totime, "HH:mm")
-                lblAppDuration.InnerHtml = CStr(DateDiff(DateInterval.Minute, FromTime, Totime)) & " Minutes"
+                lblAppDuration.InnerHtml = DateDiff(DateInterval.Minute, FromTime, Totime) & " Minutes"
             End If
         Catch ex As Exception
             objGen.AddToLogFile("Method : " & Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
@@ -285,7 +285,7 @@ Partial Public Class BlockRadioAppointment
             objAppointment.EQ_Code = Request.Item("Equipment")
             objAppointment.EQ_TypeCode = HidEQTypeCode.Value.Trim
 
-            Dim sMsg As Object = New Object
+            Dim sMsg As Object
 
             If btnSaveAppointment.InnerText.ToUpper = "BLOCK SLOT" Then
                 sMsg = objCssd.CreateBlockAppnmnt(objAppointment)
